@@ -46,21 +46,21 @@ Public Class Form3
         ' Creamos el ODBC para conectar con MySQL
         sApp = "MySQL ODBC 3.51 TEST DSN"
         sDriver = "MySQL ODBC 3.51 Driver"
-        sAttributes = "DSN=" & sDsnName & Chr$(0)
-        sAttributes = sAttributes & "Server=" & sServidor & Chr$(0)
-        sAttributes = sAttributes & "Description=" & sApp & Chr$(0)
+        sAttributes = "DSN=" & sDsnName & Chr(0)
+        sAttributes = sAttributes & "Server=" & sServidor & Chr(0)
+        sAttributes = sAttributes & "Description=" & sApp & Chr(0)
         ' Definimos ODBC para conectar al servidor MySQL sin base definida
         x = SQLConfigDataSource(0, 3, sDriver, sAttributes)
 
         ' Definimos ODBC para conectar al servidor MySQL con base definida
-        sAttributes = "DSN=" & sDsnName & Chr$(0)
-        sAttributes = sAttributes & "Server=" & sServidor & Chr$(0)
-        sAttributes = sAttributes & "Description=" & sApp & Chr$(0)
-        sAttributes = sAttributes & "Database=" & sBaseDD & Chr$(0)
-        sAttributes = sAttributes & "User=" & sUsuario & Chr$(0)
-        sAttributes = sAttributes & "Port=" & sPuerto & Chr$(0)
-        sAttributes = sAttributes & "Password=" & sPassword & Chr$(0)
-        sAttributes = sAttributes & "Trusted_Connection=True" & Chr$(0)
+        sAttributes = "DSN=" & sDsnName & Chr(0)
+        sAttributes = sAttributes & "Server=" & sServidor & Chr(0)
+        sAttributes = sAttributes & "Description=" & sApp & Chr(0)
+        sAttributes = sAttributes & "Database=" & sBaseDD & Chr(0)
+        sAttributes = sAttributes & "User=" & sUsuario & Chr(0)
+        sAttributes = sAttributes & "Port=" & sPuerto & Chr(0)
+        sAttributes = sAttributes & "Password=" & sPassword & Chr(0)
+        sAttributes = sAttributes & "Trusted_Connection=True" & Chr(0)
         x = SQLConfigDataSource(0, 1, sDriver, sAttributes)
 
     End Sub
@@ -71,13 +71,13 @@ Public Class Form3
         Dim stSeccion As String
 
         If blSELRIDOR Then
-            stSeccion                   = "Conexión a SELRIDOR"
+            stSeccion                   = "Conexión a PZP"
 
-            pbServidorSELRIDOR               = LeeEscribeInI(stSeccion, "Servidor", pbServidorSELRIDOR, True)
+            pbServidorPZP               = LeeEscribeInI(stSeccion, "Servidor", pbServidorPZP, True)
             pbBaseDDPZP                 = LeeEscribeInI(stSeccion, "Base de datos", pbBaseDDPZP, True)
-            pbUsuarioSELRIDOR                = LeeEscribeInI(stSeccion, "Usuario", pbUsuarioSELRIDOR, True)
-            pbPasswSELRIDOR                  = LeeEscribeInI(stSeccion, "Contraseña", pbPasswSELRIDOR, True)
-            pbPuertoSELRIDOR                 = LeeEscribeInI(stSeccion, "Puerto", pbPuertoSELRIDOR, True)
+            pbUsuarioPZP                = LeeEscribeInI(stSeccion, "Usuario", pbUsuarioPZP, True)
+            pbPasswPZP                  = LeeEscribeInI(stSeccion, "Contraseña", pbPasswPZP, True)
+            pbPuertoPZP                 = LeeEscribeInI(stSeccion, "Puerto", pbPuertoPZP, True)
 
         Else
             stSeccion                   = "Conexión web"
@@ -141,7 +141,7 @@ Public Class Form3
         Me.Text = Me.Text + "   v " & My.Application.Info.Version.Major & "." & My.Application.Info.Version.Minor & "." & My.Application.Info.Version.Build & "." & My.Application.Info.Version.Revision
 
         If Not objDeArchivos.HayArchivo(pbArchivoIni) Then
-            CrearODBC("myodbc3-test", pbServidorSELRIDOR, pbBaseDDPZP, pbUsuarioSELRIDOR, pbPasswSELRIDOR, pbPuertoSELRIDOR)
+            CrearODBC("myodbc3-test", pbServidorPZP, pbBaseDDPZP, pbUsuarioPZP, pbPasswPZP, pbPuertoPZP)
             CrearODBC("ServidorWeb", pbServidorWeb, pbBaseDDWeb, pbUsuarioWeb, pbPasswWeb, pbPuertoWeb)
         End If
 

@@ -51,8 +51,8 @@ Public Class frmDatosDeConexion
     ''' </summary>
     Private Sub GrabaIni(ByVal blPZP As Boolean)
         ' Aquí se graban los datos en el archivo INI.
-        Dim dbINI1 As New SydeTor.libLORVIREX
-        Dim dbUtil As New SydeTor.Utilerias
+        Dim dbINI1 As New JLpz5gj.libJLCM
+        Dim dbUtil As New JLpz5gj.Utilerias
         Dim lpSeccionINI As String
 
         If blPZP Then
