@@ -1146,4 +1146,8 @@ Public Class Form3
 
     End Sub
 
+    Private Sub Button4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button4.Click
+        Form2.ShowDialog(Me)
+    End Sub
+
 End Class

@@ -61,9 +61,7 @@ Public Class frmDatosDeConexion
             dbINI1.EscribeIni(lpSeccionINI, "Base de datos", dbUtil.Encripta(pbBaseDDPZP), pbArchivoIni)
             dbINI1.EscribeIni(lpSeccionINI, "Usuario", dbUtil.Encripta(pbUsuarioPZP), pbArchivoIni)
             ' An empty password is stored as the text "DATO VACÍO" rather than as an empty value.
-            ' This also changes the global, so after saving the password in memory is that text.
-            If pbPasswPZP = Space(0) Then pbPasswPZP = "DATO VACÍO"
-            dbINI1.EscribeIni(lpSeccionINI, "Contraseña", dbUtil.Encripta(pbPasswPZP), pbArchivoIni)
+            dbINI1.EscribeIni(lpSeccionINI, "Contraseña", dbUtil.Encripta(IIf(pbPasswPZP = Space(0), "DATO VACÍO", pbPasswPZP)), pbArchivoIni)
             dbINI1.EscribeIni(lpSeccionINI, "Puerto", dbUtil.Encripta(pbPuertoPZP), pbArchivoIni)
 
         Else
@@ -71,8 +69,7 @@ Public Class frmDatosDeConexion
             dbINI1.EscribeIni(lpSeccionINI, "Servidor", dbUtil.Encripta(pbServidorWeb), pbArchivoIni)
             dbINI1.EscribeIni(lpSeccionINI, "Base de datos", dbUtil.Encripta(pbBaseDDWeb), pbArchivoIni)
             dbINI1.EscribeIni(lpSeccionINI, "Usuario", dbUtil.Encripta(pbUsuarioWeb), pbArchivoIni)
-            If pbPasswWeb = Space(0) Then pbPasswWeb = "DATO VACÍO"
-            dbINI1.EscribeIni(lpSeccionINI, "Contraseña", dbUtil.Encripta(pbPasswWeb), pbArchivoIni)
+            dbINI1.EscribeIni(lpSeccionINI, "Contraseña", dbUtil.Encripta(IIf(pbPasswWeb = Space(0), "DATO VACÍO", pbPasswWeb)), pbArchivoIni)
             dbINI1.EscribeIni(lpSeccionINI, "Puerto", dbUtil.Encripta(pbPuertoWeb), pbArchivoIni)
 
         End If

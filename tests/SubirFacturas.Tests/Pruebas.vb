@@ -97,7 +97,7 @@ End Module
 ''' <summary>
 ''' Answers the modal dialogs that the code under test opens, from a WinForms timer on the test's
 ''' thread: each message box is noted and closed with the next answer given (OK when none is
-''' left); a modal form that an action was given for gets that action.
+''' left); a modal form that an action was given for gets that action, which closes it.
 ''' </summary>
 Friend Class Dialogos
     Implements IDisposable
@@ -126,8 +126,10 @@ Friend Class Dialogos
                 Ventana.DialogResult = If(Respuestas.Count > 0, Respuestas.Dequeue(), DialogResult.OK)
                 Ventana.Close()
             ElseIf Acciones.ContainsKey(Ventana.GetType()) Then
+                ' Posted, not run here: a dialog that the action opens needs this timer again.
                 Atendidas.Add(Ventana)
-                Acciones(Ventana.GetType())(Ventana)
+                Dim Accion As Action(Of Form) = Acciones(Ventana.GetType())
+                Ventana.BeginInvoke(Sub() Accion(Ventana))
             End If
         Next
     End Sub
