@@ -107,6 +107,7 @@ Friend Class Dialogos
     Private ReadOnly Acciones As New Dictionary(Of Type, Action(Of Form))
     Private ReadOnly Atendidas As New HashSet(Of Form)
     Public ReadOnly Mensajes As New List(Of String)
+    Private Falla As Exception
 
     Public Sub New(ByVal ParamArray Respuestas() As DialogResult)
         Me.Respuestas = New Queue(Of DialogResult)(Respuestas)
@@ -129,12 +130,21 @@ Friend Class Dialogos
                 ' Posted, not run here: a dialog that the action opens needs this timer again.
                 Atendidas.Add(Ventana)
                 Dim Accion As Action(Of Form) = Acciones(Ventana.GetType())
-                Ventana.BeginInvoke(Sub() Accion(Ventana))
+                Ventana.BeginInvoke(Sub()
+                                        Try
+                                            Accion(Ventana)
+                                        Catch ex As Exception
+                                            Falla = ex
+                                            Ventana.Close()
+                                        End Try
+                                    End Sub)
             End If
         Next
     End Sub
 
+    ''' <summary>Stops answering; a failure inside an action is thrown here.</summary>
     Public Sub Dispose() Implements IDisposable.Dispose
         Reloj.Dispose()
+        If Falla IsNot Nothing Then Throw New Exception("Falló la acción sobre un diálogo", Falla)
     End Sub
 End Class
