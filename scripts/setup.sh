@@ -21,8 +21,8 @@ fi
 # The code names tables without regard to case (FacturasDetalle, Usuarios), as a MySQL server
 # on Windows takes them.
 printf '[mysqld]\nlower_case_table_names=1\n' > /etc/mysql/mariadb.conf.d/99-subir-facturas.cnf
-if ! mysqladmin ping >/dev/null 2>&1; then
-    service mariadb start
+if [ "$(mysql -N -e 'select @@lower_case_table_names' 2>/dev/null)" != 1 ]; then
+    service mariadb restart
 fi
 
 mysql < src/db/datos1.sql
