@@ -27,10 +27,6 @@ Public Class FacturasTests
         Return Etiqueta
     End Function
 
-    Private Shared Function Filas(ByVal Sql As String) As String()
-        Return Consulta(Sql).Rows.Cast(Of DataRow).Select(Function(Fila) String.Join("|", Fila.ItemArray)).ToArray()
-    End Function
-
     <Fact>
     Public Sub Subir_CopiaLasFacturasNuevasSuDetalleYLosAutos()
         EnHilo(Sub()

@@ -82,14 +82,12 @@ Friend Module Pruebas
         End Using
     End Sub
 
-    Public Function Consulta(ByVal Sql As String, ByVal ParamArray Valores() As Object) As DataTable
+    ''' <summary>The rows a query gives, each as its values joined by "|".</summary>
+    Public Function Filas(ByVal Sql As String) As String()
         Using Conn As OdbcConnection = Conexion(), Adaptador As New OdbcDataAdapter(Sql, Conn)
-            For Each Valor As Object In Valores
-                Adaptador.SelectCommand.Parameters.AddWithValue("@p", Valor)
-            Next
             Dim Tabla As New DataTable
             Adaptador.Fill(Tabla)
-            Return Tabla
+            Return Tabla.Rows.Cast(Of DataRow).Select(Function(Fila) String.Join("|", Fila.ItemArray)).ToArray()
         End Using
     End Function
 End Module

@@ -23,10 +23,6 @@ Public Class SubirTests
         Principal.Dispose()
     End Sub
 
-    Private Shared Function Filas(ByVal Sql As String) As String()
-        Return Consulta(Sql).Rows.Cast(Of DataRow).Select(Function(Fila) String.Join("|", Fila.ItemArray)).ToArray()
-    End Function
-
     <Fact>
     Public Sub Subir_LlevaRemisionesDetalleYAutosALaWeb()
         EnHilo(Sub()

@@ -5,8 +5,7 @@ Public Class UsuariosTests
     End Sub
 
     Private Shared Function Usuarios() As String()
-        Return Consulta("Select Usuario, Contraseña, Valor from base_web.Usuarios order by Usuario").Rows.Cast(Of DataRow) _
-            .Select(Function(Fila) String.Join("|", Fila.ItemArray)).ToArray()
+        Return Filas("Select Usuario, Contraseña, Valor from base_web.Usuarios order by Usuario")
     End Function
 
     <Fact>
