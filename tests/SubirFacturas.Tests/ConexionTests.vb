@@ -55,18 +55,22 @@ Public Class ConexionTests
     End Sub
 
     <Fact>
-    Public Sub Arranque_SinUnDato_LoEscribeConSuValorPorOmisionYLoLee()
+    Public Sub PrimerArranque_SinIni_EscribeCadaDatoConSuValorPorOmisionYLoLee()
         EnHilo(Sub()
-                   Dim Lineas = IO.File.ReadAllLines(pbArchivoIni).ToList()
-                   Lineas.RemoveAt(Lineas.LastIndexOf(Lineas.Last(Function(l) l.StartsWith("Puerto="))))
-                   IO.File.WriteAllLines(pbArchivoIni, Lineas)
-                   pbPuertoWeb = "3306"
+                   IO.File.Delete(pbArchivoIni)
+                   pbServidorPZP = "localhost"
+                   pbUsuarioPZP = "subir_facturas"
+                   pbPasswPZP = "subir_facturas"
+                   pbServidorWeb = "localhost"
+                   pbUsuarioWeb = "subir_facturas"
+                   pbPasswWeb = "subir_facturas"
                    Using Avisos As New Dialogos()
                        Dim Principal As Form3 = Arranca()
 
                        Assert.Empty(Avisos.Mensajes)
-                       Assert.Equal("3306", pbPuertoWeb)
-                       Assert.Equal(New Utilerias().Encripta("3306"), New libJLCM().LeeIni(Web, "Puerto", pbArchivoIni))
+                       Assert.Equal(ConnectionState.Open, DirectCast(Campo(Principal, "BaseConnWeb"), OdbcConnection).State)
+                       Assert.Equal(New Utilerias().Encripta("base_web"), New libJLCM().LeeIni(Web, "Base de datos", pbArchivoIni))
+                       Assert.Equal(New Utilerias().Encripta("3306"), New libJLCM().LeeIni(PZP, "Puerto", pbArchivoIni))
                    End Using
                End Sub)
     End Sub
