@@ -7,13 +7,15 @@ Imports System.Data.Odbc
 Public Class Form2
 
     ''' <summary>
-    ''' Both connections are fields, so they live as long as the form and are reused on every click
-    ''' of Button1.
+    ''' Both connections are fields, reused on every click of Button1 and closed with the form.
     ''' </summary>
     Dim BaseConnDatos As New OdbcConnection
     Dim BaseConnWeb As New OdbcConnection
 
     Private Sub Form2_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
+        ' Button1_Click opens them again if the form is shown once more.
+        BaseConnDatos.Close()
+        BaseConnWeb.Close()
     End Sub
 
     Private Sub Form2_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
@@ -38,7 +40,7 @@ Public Class Form2
             BaseConnWeb.Open()
         End If
         ' The whole web facturas table is loaded. Row 0 of the descending order gives the highest
-        ' web Id, and Rows.Count gives the web row count used below.
+        ' web Id (0 while the table is empty), and Rows.Count gives the web row count used below.
         Dim FacDatosWeb As OdbcDataAdapter = New OdbcDataAdapter("Select * From facturas order by Id desc", BaseConnWeb)
         Dim MaxFactuasWeb As DataSet = New System.Data.DataSet
         FacDatosWeb.Fill(MaxFactuasWeb, "facturas")
@@ -47,33 +49,32 @@ Public Class Form2
         Dim MaxFacturas As DataSet = New System.Data.DataSet
         FacturasApatir.Fill(MaxFacturas, "facturas")
 
-        ' Both tables must hold at least one row. Rows(0) on an empty table throws here, outside
-        ' the Try and before any transaction exists. The Id goes through its string form into a
-        ' Short, so an Id above 32767 fails to convert.
-        Dim IdFacturasDatos As Short = MaxFacturas.Tables("facturas").Rows(0).Item("Id").ToString
-        Dim IdFacturasWeb As Short = MaxFactuasWeb.Tables("facturas").Rows(0).Item("Id").ToString
+        ' An empty table leaves its Id at 0, so on the first upload every local row is new.
+        Dim IdFacturasDatos As Integer
+        Dim IdFacturasWeb As Integer
+        If MaxFacturas.Tables("facturas").Rows.Count > 0 Then IdFacturasDatos = MaxFacturas.Tables("facturas").Rows(0).Item("Id").ToString
+        If MaxFactuasWeb.Tables("facturas").Rows.Count > 0 Then IdFacturasWeb = MaxFactuasWeb.Tables("facturas").Rows(0).Item("Id").ToString
 
-        ' These counts are also Short, so a table with more than 32767 rows fails to convert.
-        Dim ContRegWeb As Short = MaxFactuasWeb.Tables("facturas").Rows.Count
-        Dim ContRegDatos As Short = MaxFacturas.Tables("facturas").Rows.Count
-        Dim ContAS As Short
+        Dim ContRegWeb As Integer = MaxFactuasWeb.Tables("facturas").Rows.Count
+        Dim ContRegDatos As Integer = MaxFacturas.Tables("facturas").Rows.Count
+        Dim ContAS As Integer
         ' The row counts decide whether to run, but the rows copied are chosen by Id. For example,
         ' with 120 local rows, 118 web rows and a top web Id of 500, the run copies local rows
         ' with Id greater than 500. When the local count is equal or smaller, nothing happens and
         ' no message is shown.
         If ContRegDatos <> ContRegWeb Then
             If ContRegDatos > ContRegWeb Then
-                Dim FacturaS As Short, SerieS As String, ClienteS As String, FechaS As String, HoraS As String, VenceS As String, NombreS As String, TelefonoS As String, DomicilioS As String, Cps As String, ColoniaS As String, CiudadS As String
+                Dim FacturaS As Integer, SerieS As String, ClienteS As String, FechaS As String, HoraS As String, VenceS As String, NombreS As String, TelefonoS As String, DomicilioS As String, Cps As String, ColoniaS As String, CiudadS As String
                 Dim EstadoS As String, RFCs As String, DESCUENTOS As Double, SUBTOTALs As Double, IVAS As Double, IMPUESTOADS As Double, DESC1S As Double, DESC2S As Double, DESC3S As Double, DESC4S As Double, DESC5S As Double
                 Dim NotaF1S As String, NotaF2S As String, NotaF3S As String, NotaF4S As String, NotaF5S As String, NotaS As String, MONEDAS As Short, PARIDADS As Double, VENDEDORS As String, COMISIONS As Double, PAGOSS As Short
-                Dim SALDOS As Double, CANCELADAS As Short, FormaPagoS As String, FolioPagoS As Short, OtroSaldoS As Double, MotivocancelacionS As String, USUARIOS As String, AfectadaS As Short, PdeVS As Short, INTERESESS As Double
+                Dim SALDOS As Double, CANCELADAS As Short, FormaPagoS As String, FolioPagoS As Integer, OtroSaldoS As Double, MotivocancelacionS As String, USUARIOS As String, AfectadaS As Short, PdeVS As Short, INTERESESS As Double
                 Dim PorcenInteresS As Double, Cargo1ConceptoS As String, Cargo2ConceptoS As String, Cargo3ConceptoS As String, Cargo1CantidadS As Double, Cargo2CantidadS As Double, Cargo3CantidadS As Double, PlazoIntereseS As Short
-                Dim PorAnticipoS As Short, DisponibleS As Double, SaldoAfavorS As Double, AnticipoS As Double, UsoSaldoAfavorS As Double, FechaDelPagoS As String, RetencionS As Double, RetencionPorcenS As Short, PlacasS As String
+                Dim PorAnticipoS As Short, DisponibleS As Double, SaldoAfavorS As Double, AnticipoS As Double, UsoSaldoAfavorS As Double, FechaDelPagoS As String, RetencionS As Double, RetencionPorcenS As Double, PlacasS As String
                 Dim CadenaOriginalS As String, SelloDigitalS As String, SerieCertificadoS As String, NumeroAprobacionS As String, AnioAprobacionS As String
-                Dim CalleS As String, NumExteriorS As String, NumInteriorS As String, ReferenciaDomicS As String, LocalidadS As String, PaisS As String, EmailS As String, IdS As Short
-                Dim Id As Short, Partida As Short, Producto As String, Descripcion As String, Cantidad As Double, PrecioBruto As Double, PrecioNeto As Double, NOTAF0 As String, DESC1 As Double, DESC2 As Double, DESC3 As Double
-                Dim MONEDA As Short, IVA As Double, IMPUESTOAD As Double, PARIDAD As Double, PEDIDOs As Short, PARTIDAP As Short, REMISION As Short, PARTIDAR As Short, costopromediO As Double, PRECIO1 As Double, DEVUELTOS As Double
-                Dim NOTARENGLON As String, CLAVEALTERNA As String, MONEDACOMPRA As Short, PARIDADCOMPRA As Short, PartidaPdeVS As Short, IdExternaS As String, FacturaXanticipoS As Short, BultosS As Double, NumeroDePrecioS As Short
+                Dim CalleS As String, NumExteriorS As String, NumInteriorS As String, ReferenciaDomicS As String, LocalidadS As String, PaisS As String, EmailS As String, IdS As Integer
+                Dim Id As Integer, Partida As Short, Producto As String, Descripcion As String, Cantidad As Double, PrecioBruto As Double, PrecioNeto As Double, NOTAF0 As String, DESC1 As Double, DESC2 As Double, DESC3 As Double
+                Dim MONEDA As Short, IVA As Double, IMPUESTOAD As Double, PARIDAD As Double, PEDIDOs As Integer, PARTIDAP As Short, REMISION As Integer, PARTIDAR As Short, costopromediO As Double, PRECIO1 As Double, DEVUELTOS As Double
+                Dim NOTARENGLON As String, CLAVEALTERNA As String, MONEDACOMPRA As Short, PARIDADCOMPRA As Double, PartidaPdeVS As Short, IdExternaS As String, FacturaXanticipoS As Short, BultosS As Double, NumeroDePrecioS As Short
                 Dim Fecha As String, Clave As String, Cliente As String, Nserie As String, Marcas As String, Submarca As String, Modelo As String, Placas As String, Neconomico As String, Fechaultimoservicio As String
                 ' One transaction per connection. The local one only wraps the reads. The web one
                 ' carries every insert and the delete, so Commit and Rollback on it decide what
@@ -81,7 +82,7 @@ Public Class Form2
                 Dim Transaction As OdbcTransaction = BaseConnDatos.BeginTransaction(IsolationLevel.ReadCommitted)
                 Dim Transaction2 As OdbcTransaction = BaseConnWeb.BeginTransaction(IsolationLevel.ReadCommitted)
                 Try
-                    ' The threshold is the Short read above, so only digits are concatenated into
+                    ' The threshold is the Integer read above, so only digits are concatenated into
                     ' the query text.
                     Dim dataFacturas As OdbcDataAdapter = New OdbcDataAdapter("Select* from facturas Where Id >" & IdFacturasWeb & "", BaseConnDatos)
                     ' A command on a connection with a pending local transaction must be given
@@ -97,8 +98,8 @@ Public Class Form2
                     Dim dsF_detalle As New System.Data.DataSet
                     dataF_Detalle.Fill(dsF_detalle, "facturasdetalle")
 
-                    Dim ContFacturas As Short = dsFacturas.Tables("facturas").Rows.Count
-                    Dim ContF_detalle As Short = dsF_detalle.Tables("facturasdetalle").Rows.Count
+                    Dim ContFacturas As Integer = dsFacturas.Tables("facturas").Rows.Count
+                    Dim ContF_detalle As Integer = dsF_detalle.Tables("facturasdetalle").Rows.Count
 
                     ' auto_servicio is read with no filter. Every local row is copied on each run,
                     ' whatever the invoice Ids.
@@ -109,8 +110,8 @@ Public Class Form2
 
                     ContAS = DsAutoServ.Tables("auto_servicio").Rows.Count
 
-                    ' The loop counter is a Short, like the counts it runs to.
-                    For i As Short = 0 To ContFacturas - 1
+                    ' The loop counter is an Integer, like the counts it runs to.
+                    For i As Integer = 0 To ContFacturas - 1
                         Label1.Text = ("Subiendo Facturas")
                         ' The table was filled as "facturas" but is looked up as "Facturas".
                         ' DataSet table names match without regard to case when only one table
@@ -131,7 +132,7 @@ Public Class Form2
                         EstadoS = dsFacturas.Tables("Facturas").Rows(i).Item("Estado").ToString
                         RFCs = dsFacturas.Tables("Facturas").Rows(i).Item("RFC").ToString
                         ' A null column gives an empty string through ToString. Converting that
-                        ' empty string to Double or Short throws, so a null in any numeric column
+                        ' empty string to a number throws, so a null in any numeric column
                         ' ends in the Catch and rolls back the whole run.
                         DESCUENTOS = dsFacturas.Tables("Facturas").Rows(i).Item("Descuento").ToString
                         SUBTOTALs = dsFacturas.Tables("Facturas").Rows(i).Item("Subtotal").ToString
@@ -326,9 +327,9 @@ Public Class Form2
                     ' for the detail loop.
                     ProgressBar1.Maximum = 0
 
-                    For i As Short = 0 To ContF_detalle - 1
+                    For i As Integer = 0 To ContF_detalle - 1
                         Label1.Text = ("Subiendo F.Detalle")
-                        ' The same Short and Double conversions apply here. A null numeric column
+                        ' The same number conversions apply here. A null numeric column
                         ' in a detail row throws and rolls back the invoices already inserted.
                         Id = dsF_detalle.Tables("FacturasDetalle").Rows(i).Item("Id").ToString
                         Partida = dsF_detalle.Tables("FacturasDetalle").Rows(i).Item("Partida").ToString
@@ -428,7 +429,7 @@ Public Class Form2
                     SqlComand3.ExecuteNonQuery()
                     ' Resets the bar to 0. Nothing in the auto_servicio loop moves it after that.
                     ProgressBar1.Maximum = 0
-                    For i As Short = 0 To ContAS - 1
+                    For i As Integer = 0 To ContAS - 1
                         Label1.Text = ("Subiendo B.Autos")
                         Fecha = DsAutoServ.Tables("auto_servicio").Rows(i).Item("Fecha").ToString
                         Clave = DsAutoServ.Tables("auto_servicio").Rows(i).Item("Clave").ToString
@@ -444,7 +445,6 @@ Public Class Form2
                         ' parameters added in the same order. The auto_servicio table is not given
                         ' an Id or other key column here.
                         CadSqlBautos = "Insert into auto_servicio (Fecha, Clave, Cliente, Nserie, Marcas, Submarca, Modelo,Placas, Neconomico, Fechaultimoservicio) Values (?, ?, ?, ?, ?, ?, ?, ?, ?, ?)"
-                        MsgBox(CadSqlBautos)
                         If BaseConnWeb.State = ConnectionState.Closed Then BaseConnWeb.Open()
                         Dim SqlComand4 As New OdbcCommand
                         With SqlComand4
@@ -461,10 +461,8 @@ Public Class Form2
                             .Parameters.AddWithValue("@Modelo", Modelo)
                             .Parameters.AddWithValue("@Placas", Placas)
                             .Parameters.AddWithValue("@Neconomico", Neconomico)
-                            ' An empty or unparseable Fechaultimoservicio makes DateValue throw. A
-                            ' single such row aborts the auto_servicio replacement and the invoice
-                            ' upload together.
-                            .Parameters.AddWithValue("@Fechaultimoservicio", Format(DateValue(Fechaultimoservicio), "yyyy-MM-dd"))
+                            ' A car with no last service yet keeps the column null.
+                            .Parameters.AddWithValue("@Fechaultimoservicio", If(Fechaultimoservicio = "", DBNull.Value, Format(DateValue(Fechaultimoservicio), "yyyy-MM-dd")))
                         End With
                         SqlComand4.ExecuteNonQuery()
                     Next

@@ -38,22 +38,36 @@ Public Class FacturasTests
                    Detalle(3, 1, "Filtro")
                    Detalle(3, 2, "Balata")
                    Auto("ABC123", "2026-11-01")
-                   Auto("XYZ999", "2026-10-20")
+                   Auto("XYZ999", Nothing)
                    Ejecuta("Insert into base_web.auto_servicio (Placas) values ('VIEJA')")
                    Using Avisos As New Dialogos()
                        Assert.Equal("Finalizado", SubirFacturas(Avisos))
 
-                       Assert.Equal(3, Avisos.Mensajes.Count)
-                       Assert.StartsWith("Insert into auto_servicio", Avisos.Mensajes(0))
-                       Assert.Equal("A finalizo la transferencia de informacion", Avisos.Mensajes(2))
+                       Assert.Equal({"A finalizo la transferencia de informacion"}, Avisos.Mensajes)
                    End Using
 
                    Assert.Equal({"1|501|", "2|502|2026-12-10", "3|503|"},
                                 Filas("Select Id, Factura, Date_Format(FechaDelPago, '%Y-%m-%d') from base_web.facturas order by Id"))
                    Assert.Equal({"2|1|Aceite|3|42", "3|1|Filtro|3|43", "3|2|Balata|3|43"},
                                 Filas("Select Id, Partida, Descripcion, Cantidad, Remision from base_web.facturasdetalle order by Id, Partida"))
-                   Assert.Equal({"2026-02-01|ABC123|E-ABC123|2026-11-01", "2026-02-01|XYZ999|E-XYZ999|2026-10-20"},
+                   Assert.Equal({"2026-02-01|ABC123|E-ABC123|2026-11-01", "2026-02-01|XYZ999|E-XYZ999|"},
                                 Filas("Select Fecha, Placas, Neconomico, Date_Format(Fechaultimoservicio, '%Y-%m-%d') from base_web.auto_servicio order by Placas"))
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub Subir_ConLaWebVacia_LasSubeTodasConIdsGrandesYFracciones()
+        EnHilo(Sub()
+                   Factura("datos1", 40000)
+                   Detalle(40000, 1, "Aceite")
+                   Ejecuta("Update datos1.facturas set RetencionPorcen=10.6667")
+                   Ejecuta("Update datos1.facturasdetalle set ParidadCompra=17.25")
+                   Using Avisos As New Dialogos()
+                       Assert.Equal("Finalizado", SubirFacturas(Avisos))
+                   End Using
+
+                   Assert.Equal({"40000|40500|10.6667"}, Filas("Select Id, Factura, RetencionPorcen from base_web.facturas"))
+                   Assert.Equal({"40000|1|40040|17.25"}, Filas("Select Id, Partida, Remision, ParidadCompra from base_web.facturasdetalle"))
                End Sub)
     End Sub
 
@@ -64,18 +78,18 @@ Public Class FacturasTests
                    Factura("datos1", 1)
                    Factura("datos1", 2)
                    Detalle(2, 1, "Aceite")
+                   Ejecuta("Insert into base_web.facturasdetalle (Id, Partida, Descripcion) values (2, 1, 'Ya en la web')")
                    Auto("ABC123", "2026-11-01")
-                   Auto("SINFECHA", Nothing)
                    Ejecuta("Insert into base_web.auto_servicio (Placas) values ('VIEJA')")
                    Using Avisos As New Dialogos()
-                       Assert.Equal("Subiendo B.Autos", SubirFacturas(Avisos))
+                       Assert.Equal("Subiendo F.Detalle", SubirFacturas(Avisos))
 
-                       Assert.Equal(3, Avisos.Mensajes.Count)
+                       Assert.Equal(1, Avisos.Mensajes.Count)
                        Assert.DoesNotContain("A finalizo la transferencia de informacion", Avisos.Mensajes)
                    End Using
 
                    Assert.Equal({"1"}, Filas("Select Id from base_web.facturas"))
-                   Assert.Empty(Filas("Select Id from base_web.facturasdetalle"))
+                   Assert.Equal({"2|Ya en la web"}, Filas("Select Id, Descripcion from base_web.facturasdetalle"))
                    Assert.Equal({"VIEJA"}, Filas("Select Placas from base_web.auto_servicio"))
                End Sub)
     End Sub
