@@ -193,6 +193,7 @@ Partial Class Form3
         Me.TextBox2.Location = New System.Drawing.Point(161, 100)
         Me.TextBox2.MaxLength = 100
         Me.TextBox2.Name = "TextBox2"
+        Me.TextBox2.PasswordChar = Global.Microsoft.VisualBasic.ChrW(42)
         Me.TextBox2.Size = New System.Drawing.Size(126, 20)
         Me.TextBox2.TabIndex = 3
         '

@@ -161,6 +161,7 @@ Public Class Form3
             Exit Sub
         Else
             Button1.Enabled = False
+            Button2.Enabled = False
             BackgroundWorker1.RunWorkerAsync() 'Si no esta ocupado entonces correr el BACKGROUND1
         End If
 
@@ -302,7 +303,7 @@ Public Class Form3
         Dim lnPartidaPedido As Integer
 
         Dim lnRetencion As Double
-        Dim lnRetencionPorcen As Integer
+        Dim lnRetencionPorcen As Double
         Dim lnPlacaRemis As String
         Dim lnFechaCancela As String
         Dim lnFechaFiltro As String = "0000-00-00"
@@ -536,7 +537,7 @@ Public Class Form3
                 If lnFechultimoservicio = "" Then
                     lnInsert = "Insert into auto_servicio (Fecha,Clave,Cliente,Nserie,Marcas,Submarca,Modelo,Placas,Neconomico) Values (?,?,?,?,?,?,?,?,?)"
                 Else
-                    lnInsert = "Insert into auto_servicio (Fecha,Clave,Cliente,Nserie,Marcas,Submarca,Modelo,Placas,Neconomico) Values (?,?,?,?,?,?,?,?,?)"
+                    lnInsert = "Insert into auto_servicio (Fecha,Clave,Cliente,Nserie,Marcas,Submarca,Modelo,Placas,Neconomico,Fechaultimoservicio) Values (?,?,?,?,?,?,?,?,?,?)"
                 End If
 
                 If BaseConnWeb.State = ConnectionState.Closed Then
@@ -544,6 +545,7 @@ Public Class Form3
                 End If
 
                 Dim comando2 As OdbcCommand = ComandoWeb(lnInsert, lnFecha, lnClave, lnCliente, lnNivServic, lnMarca, lnSubmarca, lnModelo, lnPlaca, lnNumEco)
+                If lnFechultimoservicio <> "" Then comando2.Parameters.AddWithValue("@p9", Format(DateValue(lnFechultimoservicio), "yyyy-MM-dd"))
                 comando2.ExecuteNonQuery()
 
                 BackgroundWorker1.ReportProgress(i)
@@ -743,7 +745,7 @@ Public Class Form3
 
                         comcotDet.ExecuteNonQuery()
                         BackgroundWorker1.ReportProgress(i)
-                        System.Threading.Thread.Sleep(lnIdaXAct)
+                        System.Threading.Thread.Sleep(lnContDet)
                     Next
                 End If
             End If
@@ -756,12 +758,17 @@ Public Class Form3
     End Sub
 
     Private Sub BackgroundWorker1_RunWorkerCompleted(ByVal sender As System.Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles BackgroundWorker1.RunWorkerCompleted
+        If e.Error IsNot Nothing Then 'Un error fuera del Try tambien se trata como error
+            Rein = MessageBox.Show(e.Error.Message, "Error", MessageBoxButtons.RetryCancel, MessageBoxIcon.Exclamation)
+            cance = 1
+        End If
         If cance <> 0 Then 'El proceso se cancelo
             If cance = 1 Then 'Es un error
                 BackgroundWorker1.CancelAsync()
 
                 If Rein = 4 Then 'Reintentar
                     Button1.Enabled = True
+                    Button2.Enabled = True
                     var = 0
                     Subiendo = ""
                     Label1.Text = "Subir informacion"
@@ -864,7 +871,7 @@ Public Class Form3
             QryUltD.Fill(CantidarD, "remisionesdetalle")
             CantidadRealL = CantidarD.Tables("remisionesdetalle").Rows(0)("Partida").ToString
 
-            Dim QryUltDr As New Odbc.OdbcDataAdapter("Select count(Partida) as 'Partida' from remisionesdetalle Where ID=" & i & "", BaseConnWeb)
+            Dim QryUltDr As New Odbc.OdbcDataAdapter("Select count(Partida) as 'Partida' from pedidosdetalle Where ID=" & i & "", BaseConnWeb)
             Dim CantidarDr As New DataSet
             Dim CantidadRealLr As Integer
             QryUltDr.Fill(CantidarDr, "remisionesdetalle")
@@ -874,8 +881,8 @@ Public Class Form3
                 '******************************
 
                 If CantidadRealLr = 0 Then
-                    For j = 0 To CantidadRealLr - 1
-                        Dim Qrys As New Odbc.OdbcDataAdapter("Select * from remisionesdetalle Where id=" + i.ToString + " and Partida=" + j.ToString + "", BaseConnDatos)
+                    For j = 0 To CantidadRealL - 1
+                        Dim Qrys As New Odbc.OdbcDataAdapter("Select * from remisionesdetalle Where id=" + i.ToString + " order by Partida", BaseConnDatos)
                         Dim Dats As New DataSet
 
 
@@ -910,7 +917,7 @@ Public Class Form3
                             If BaseConnWeb.State = ConnectionState.Closed Then
                                 BaseConnWeb.Open()
                             End If
-                            Dim comando1 As OdbcCommand = ComandoWeb(sSql, var_id, var_partida, var_producto, var_descripcion, var_cantidad, var_preciobruto, var_precioneto, var_nota, var_desc1, var_desc2, var_desc3, lnMoneda, var_iva, var_impuestoad, var_paridad, var_pedido, var_partidapedido, var_notarenglon, var_clavealterna, var_idexterna, var_bultos, var_numeroprecio)
+                            Dim comando1 As OdbcCommand = ComandoWeb(sSql, var_id, var_partida, var_producto, var_descripcion, var_cantidad, var_preciobruto, var_precioneto, var_nota, var_desc1, var_desc2, var_desc3, var_moneda, var_iva, var_impuestoad, var_paridad, var_pedido, var_partidapedido, var_notarenglon, var_clavealterna, var_idexterna, var_bultos, var_numeroprecio)
                             comando1.ExecuteNonQuery()
                             BackgroundWorker1.ReportProgress(i)
                             System.Threading.Thread.Sleep(CantidadReal)
@@ -918,8 +925,8 @@ Public Class Form3
                     Next
                 ElseIf CantidadRealLr <> 0 Then
                     CantidadRealLr = CantidadRealLr + 1
-                    For j = 0 To CantidadRealLr - 1
-                        Dim Qrys As New Odbc.OdbcDataAdapter("Select * from remisionesdetalle Where id=" + i.ToString + " and Partida=" + CantidadRealLr.ToString + "", BaseConnDatos)
+                    For j = CantidadRealLr - 1 To CantidadRealL - 1 'las que faltan en la web, despues de las que ya tiene
+                        Dim Qrys As New Odbc.OdbcDataAdapter("Select * from remisionesdetalle Where id=" + i.ToString + " order by Partida", BaseConnDatos)
                         Dim Dats As New DataSet
 
 
@@ -955,7 +962,7 @@ Public Class Form3
                             If BaseConnWeb.State = ConnectionState.Closed Then
                                 BaseConnWeb.Open()
                             End If
-                            Dim comando1 As OdbcCommand = ComandoWeb(sSql, var_id, var_partida, var_producto, var_descripcion, var_cantidad, var_preciobruto, var_precioneto, var_nota, var_desc1, var_desc2, var_desc3, lnMoneda, var_iva, var_impuestoad, var_paridad, var_pedido, var_partidapedido, var_notarenglon, var_clavealterna, var_idexterna, var_bultos, var_numeroprecio)
+                            Dim comando1 As OdbcCommand = ComandoWeb(sSql, var_id, var_partida, var_producto, var_descripcion, var_cantidad, var_preciobruto, var_precioneto, var_nota, var_desc1, var_desc2, var_desc3, var_moneda, var_iva, var_impuestoad, var_paridad, var_pedido, var_partidapedido, var_notarenglon, var_clavealterna, var_idexterna, var_bultos, var_numeroprecio)
                             comando1.ExecuteNonQuery()
                             BackgroundWorker1.ReportProgress(i)
                             System.Threading.Thread.Sleep(CantidadReal)
@@ -968,7 +975,11 @@ Public Class Form3
     End Sub
 
     Private Sub BackgroundWorker2_RunWorkerCompleted(ByVal sender As System.Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles BackgroundWorker2.RunWorkerCompleted
-        MsgBox("Ha terminado de revisar", MsgBoxStyle.Information)
+        If e.Error IsNot Nothing Then
+            MessageBox.Show(e.Error.Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
+        Else
+            MsgBox("Ha terminado de revisar", MsgBoxStyle.Information)
+        End If
         Button1.Enabled = True
         Button2.Enabled = True
         Label1.Text = "Subir Informacion"

@@ -49,7 +49,7 @@ CREATE TABLE IF NOT EXISTS pedidos (
     Cargo2Cantidad DOUBLE NOT NULL DEFAULT 0,
     Cargo3Cantidad DOUBLE NOT NULL DEFAULT 0,
     Retencion DOUBLE NOT NULL DEFAULT 0,
-    RetencionPorcen INT NOT NULL DEFAULT 0,
+    RetencionPorcen DOUBLE NOT NULL DEFAULT 0,
     Placas VARCHAR(20) NOT NULL DEFAULT '',
     Saldoafavor DOUBLE NOT NULL DEFAULT 0,
     FechaCancelacion DATE NULL

@@ -54,6 +54,7 @@ Friend Module Pruebas
     Public Function Arranca() As Form3
         Formas.Form3.Show()
         Application.DoEvents()
+        SynchronizationContext.SetSynchronizationContext(New ContextoDelHilo())
         Return Formas.Form3
     End Function
 
@@ -91,6 +92,24 @@ Friend Module Pruebas
         End Using
     End Function
 End Module
+
+''' <summary>
+''' Ends a BackgroundWorker on the thread that started it, as WinForms does on the program's own
+''' thread (Mono's WinForms context sends everything to the first thread that used WinForms).
+''' </summary>
+Friend Class ContextoDelHilo
+    Inherits SynchronizationContext
+
+    Private ReadOnly Marcador As New Control
+
+    Public Sub New()
+        Marcador.Handle.ToString()
+    End Sub
+
+    Public Overrides Sub Post(ByVal d As SendOrPostCallback, ByVal state As Object)
+        Marcador.BeginInvoke(d, state)
+    End Sub
+End Class
 
 ''' <summary>
 ''' Answers the modal dialogs that the code under test opens, from a WinForms timer on the test's

@@ -1,4 +1,5 @@
 Imports System.ComponentModel
+Imports System.Diagnostics
 
 ''' <summary>Form3's upload of remisiones as web pedidos (Button1's BackgroundWorker1).</summary>
 Public Class SubirTests
@@ -30,6 +31,7 @@ Public Class SubirTests
                    Auto("XYZ999", "E-2")
                    Remision(1, "ABC123", "Aceite", "Filtro")
                    Remision(2, "XYZ999", "Llanta")
+                   Ejecuta("Update datos1.remisiones set RetencionPorcen=10.6667 where Id=1")
                    Ejecuta("Insert into base_web.auto_servicio (Placas, Neconomico) values ('VIEJA', 'E-0')")
                    Using Avisos As New Dialogos()
                        Subir()
@@ -37,8 +39,8 @@ Public Class SubirTests
                        Assert.Empty(Avisos.Mensajes)
                    End Using
 
-                   Assert.Equal({"1|101|Cliente 1|10:00:00|50.5|ABC123", "2|102|Cliente 2|10:00:00|50.5|XYZ999"},
-                                Filas("Select Id, Factura, Nombre, Hora, Subtotal, Placas from base_web.pedidos order by Id"))
+                   Assert.Equal({"1|101|Cliente 1|10:00:00|50.5|ABC123|10.6667", "2|102|Cliente 2|10:00:00|50.5|XYZ999|0"},
+                                Filas("Select Id, Factura, Nombre, Hora, Subtotal, Placas, RetencionPorcen from base_web.pedidos order by Id"))
                    Assert.Equal({"1|1|Aceite|2|1", "1|2|Filtro|2|2", "2|1|Llanta|2|1"},
                                 Filas("Select Id, Partida, Descripcion, Cantidad, PartidaCotizacion from base_web.pedidosdetalle order by Id, Partida"))
                    Assert.Equal({"2026-01-15|C-ABC123|ABC123|E-1", "2026-01-15|C-XYZ999|XYZ999|E-2"},
@@ -70,26 +72,74 @@ Public Class SubirTests
     Public Sub Subir_OtraVez_SubeDeNuevoLasCambiadasOCanceladasYDejaLasDemas()
         EnHilo(Sub()
                    Auto("ABC123", "E-1")
-                   Remision(1, "ABC123", "Aceite")
+                   Remision(40000, "ABC123", "Aceite")
                    Remision(2, "ABC123", "Llanta")
                    Remision(3, "ABC123", "Balata")
                    Using Avisos As New Dialogos()
                        Subir()
-                       Ejecuta("Update datos1.remisiones set Hora='11:30:00' where Id=1")
-                       Ejecuta("Update datos1.remisionesdetalle set Descripcion='Aceite sintetico' where Id=1")
+                       Ejecuta("Update datos1.remisiones set Hora='11:30:00' where Id=40000")
+                       Ejecuta("Update datos1.remisionesdetalle set Descripcion='Aceite sintetico' where Id=40000")
                        Ejecuta("Update datos1.remisiones set Cancelada=1, FechaCancelacion='2026-12-14' where Id=2")
                        Ejecuta("Update datos1.remisionesdetalle set Descripcion='Llanta cancelada' where Id=2")
                        Ejecuta("Update base_web.pedidos set Nombre='Solo en la web' where Id=3")
                        Ejecuta("Update base_web.pedidosdetalle set Descripcion='Solo en la web' where Id=3")
+                       Dim Tiempo As Stopwatch = Stopwatch.StartNew()
                        Subir()
 
+                       Assert.True(Tiempo.Elapsed < TimeSpan.FromSeconds(10))
                        Assert.Empty(Avisos.Mensajes)
                    End Using
 
-                   Assert.Equal({"1|11:30:00|0|0000-00-00|Cliente 1", "2|10:00:00|1|2026-12-14|Cliente 2", "3|10:00:00|0|0000-00-00|Solo en la web"},
+                   Assert.Equal({"2|10:00:00|1|2026-12-14|Cliente 2", "3|10:00:00|0|0000-00-00|Solo en la web", "40000|11:30:00|0|0000-00-00|Cliente 40000"},
                                 Filas("Select Id, Hora, Cancelada, Date_Format(FechaCancelacion, '%Y-%m-%d'), Nombre from base_web.pedidos order by Id"))
-                   Assert.Equal({"1|Aceite sintetico", "2|Llanta cancelada", "3|Solo en la web"},
+                   Assert.Equal({"2|Llanta cancelada", "3|Solo en la web", "40000|Aceite sintetico"},
                                 Filas("Select Id, Descripcion from base_web.pedidosdetalle order by Id"))
+               End Sub)
+    End Sub
+
+    ''' <summary>Runs the click's BackgroundWorker to its end, which a Retry answer leaves on the form.</summary>
+    Private Shared Sub Espera(ByVal Boton As Button)
+        Do Until Boton.Enabled
+            Application.DoEvents()
+            Threading.Thread.Sleep(10)
+        Loop
+    End Sub
+
+    <Fact>
+    Public Sub Subir_SinConexion_MuestraElErrorYDejaReintentar()
+        EnHilo(Sub()
+                   Using Avisos As New Dialogos(DialogResult.Retry)
+                       Dim Principal As Form3 = Arranca()
+                       pbPuertoWeb = "1"
+                       Principal.Button1.PerformClick()
+                       Assert.False(Principal.Button2.Enabled)
+                       Espera(Principal.Button1)
+
+                       Assert.True(Principal.Button2.Enabled)
+                       Assert.Equal(1, Avisos.Mensajes.Count)
+                       Assert.StartsWith("ERROR", Avisos.Mensajes(0))
+                   End Using
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub Revisar_SubeLasPartidasQueFaltanEnLaWebYMuestraElError()
+        EnHilo(Sub()
+                   For Each Linea As String In {"0|1|A", "0|2|B", "1|1|C", "1|2|D", "1|3|E"}
+                       Ejecuta("Insert into datos1.remisionesdetalle (Id, Partida, Descripcion, Moneda) values (?, ?, ?, 2)", Linea.Split("|"c))
+                   Next
+                   Ejecuta("Insert into base_web.pedidosdetalle (Id, Partida, Descripcion, Moneda) values (1, 1, 'C', 2)")
+                   Using Avisos As New Dialogos()
+                       Dim Principal As Form3 = Arranca()
+                       Invoca(Principal, "Button2_Click", Principal.Button2, EventArgs.Empty)
+                       Espera(Principal.Button2)
+                       Assert.Equal({"0|1|A|2", "0|2|B|2", "1|1|C|2", "1|2|D|2", "1|3|E|2"},
+                                    Filas("Select Id, Partida, Descripcion, Moneda from base_web.pedidosdetalle order by Id, Partida"))
+
+                       Invoca(Principal, "BackgroundWorker2_RunWorkerCompleted", Principal.BackgroundWorker2,
+                              New RunWorkerCompletedEventArgs(Nothing, New Exception("Sin conexión"), False))
+                       Assert.Equal({"Ha terminado de revisar", "Sin conexión"}, Avisos.Mensajes)
+                   End Using
                End Sub)
     End Sub
 End Class

@@ -24,6 +24,7 @@ Public Class UsuariosTests
                        Principal.TextBox1.Text = "ana"
                        Tecla(Principal, Keys.Return)
                        Assert.Equal("clave1", Principal.TextBox2.Text)
+                       Assert.Equal("*"c, Principal.TextBox2.PasswordChar)
                        Assert.True(Principal.RadioButton1.Checked)
                        Assert.False(Principal.TextBox1.Enabled)
                        Principal.TextBox2.Text = "clave2"
