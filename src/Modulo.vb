@@ -148,13 +148,13 @@ Module Modulo
         Dim ClvLeeIni = New JLpz5gj.libJLCM
         Dim ClvEn = New JLpz5gj.Utilerias
         Dim strValor As String
+        Dim blEscrito As Boolean
 
-        ' The loop exits only after a non-empty value is read back, so a missing key is written
-        ' first and then read again, passing through the same decrypt and marker steps as a stored
-        ' one.
+        ' A missing key is written first and then read again, passing through the same decrypt and
+        ' marker steps as a stored one. Where that write did not last, the value written is used.
         Do
             strValor = Trim(ClvLeeIni.LeeIni(Seccion, Dato, pbArchivoIni))
-            If strValor = Space(0) Then
+            If strValor = Space(0) And Not blEscrito Then
                 ' An empty default is stored as the marker "DATO VACÍO" so the key is not read
                 ' back as empty; the marker turns back into an empty string below.
                 If ValorDefault = Space(0) Then ValorDefault = "DATO VACÍO"
@@ -162,7 +162,9 @@ Module Modulo
                 If Encriptar Then _
                     ValorDefault = ClvEn.Encripta(ValorDefault)
                 ClvLeeIni.EscribeIni(Seccion, Dato, ValorDefault, pbArchivoIni)
+                blEscrito = True
             Else     'está en el ini
+                If strValor = Space(0) Then strValor = ValorDefault
                 If Encriptar Then _
                     strValor = ClvEn.DesEncripta(strValor)
                 ' The marker is checked after decrypting, so it works for encrypted entries too.

@@ -155,8 +155,7 @@ Public Class frmDatosDeConexion
         If blConexorPZP And blConexorweb Then
             MsgBox("Conexión correcta a los servidores indicados", MsgBoxStyle.Information, "Atención")
         Else
-            ' If both tests fail, blConexorweb is False, so the message names only the web server.
-            MsgBox("No es posible conectar al servidor " + IIf(blConexorweb, " de PuntoZero", "Web"), _
+            MsgBox("No es posible conectar al servidor " + IIf(blConexorweb, " de PuntoZero", IIf(blConexorPZP, "Web", "Web ni al de PuntoZero")), _
                MsgBoxStyle.Exclamation, "Error")
         End If
     End Sub
