@@ -40,7 +40,7 @@ Public Class Form2
             BaseConnWeb.Open()
         End If
         ' The whole web facturas table is loaded. Row 0 of the descending order gives the highest
-        ' web Id (0 while the table is empty), and Rows.Count gives the web row count used below.
+        ' web Id, and Rows.Count gives the web row count used below.
         Dim FacDatosWeb As OdbcDataAdapter = New OdbcDataAdapter("Select * From facturas order by Id desc", BaseConnWeb)
         Dim MaxFactuasWeb As DataSet = New System.Data.DataSet
         FacDatosWeb.Fill(MaxFactuasWeb, "facturas")

@@ -924,8 +924,7 @@ Public Class Form3
                         End If
                     Next
                 ElseIf CantidadRealLr <> 0 Then
-                    CantidadRealLr = CantidadRealLr + 1
-                    For j = CantidadRealLr - 1 To CantidadRealL - 1 'las que faltan en la web, despues de las que ya tiene
+                    For j = CantidadRealLr To CantidadRealL - 1 'las que faltan en la web, despues de las que ya tiene
                         Dim Qrys As New Odbc.OdbcDataAdapter("Select * from remisionesdetalle Where id=" + i.ToString + " order by Partida", BaseConnDatos)
                         Dim Dats As New DataSet
 

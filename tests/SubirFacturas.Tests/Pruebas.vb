@@ -103,6 +103,7 @@ Friend Class ContextoDelHilo
     Private ReadOnly Marcador As New Control
 
     Public Sub New()
+        ' BeginInvoke needs the control's window: asking for its handle creates it on this thread.
         Marcador.Handle.ToString()
     End Sub
 
