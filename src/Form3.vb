@@ -37,11 +37,9 @@ Public Class Form3
         '   sBaseDD:    Base de datos por defecto. Al conectar, esta será la base donde estemos.
         '   sUsuario:   Nombre de cuenta MySQL con la que se conectará.
 
-        Dim lReturn As Integer
         Dim sDriver As String
         Dim sAttributes As String
         Dim sApp As String
-        Dim x As Integer
 
         ' Creamos el ODBC para conectar con MySQL
         sApp = "MySQL ODBC 3.51 TEST DSN"
@@ -50,7 +48,7 @@ Public Class Form3
         sAttributes = sAttributes & "Server=" & sServidor & Chr(0)
         sAttributes = sAttributes & "Description=" & sApp & Chr(0)
         ' Definimos ODBC para conectar al servidor MySQL sin base definida
-        x = SQLConfigDataSource(0, 3, sDriver, sAttributes)
+        SQLConfigDataSource(0, 3, sDriver, sAttributes)
 
         ' Definimos ODBC para conectar al servidor MySQL con base definida
         sAttributes = "DSN=" & sDsnName & Chr(0)
@@ -61,7 +59,7 @@ Public Class Form3
         sAttributes = sAttributes & "Port=" & sPuerto & Chr(0)
         sAttributes = sAttributes & "Password=" & sPassword & Chr(0)
         sAttributes = sAttributes & "Trusted_Connection=True" & Chr(0)
-        x = SQLConfigDataSource(0, 1, sDriver, sAttributes)
+        SQLConfigDataSource(0, 1, sDriver, sAttributes)
 
     End Sub
     Private Sub Form3_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
@@ -196,19 +194,13 @@ Public Class Form3
 
         cance = 0 'nos define que el proceso no se ha cancelado
         Subiendo = "Consultando informacion..."
-        Dim loCadena As String
         Dim lnInsert As String
         Dim lnID As Integer 'id
         Dim lnFactura As Integer 'factura
-        Dim Lnn As String 'nombre de la construccion por el que hay que filtrar
         Dim lnPartida As Integer 'partida
         Dim lnDescripcion As String 'Descripcion
         Dim lnCantidad As Double 'cantidad
-        Dim lnPunitario As Double 'punitario
-        Dim lnstatus As Integer 'Cancelados o no
-        Dim lnCadMov As String
         Dim lnInsertPa As String
-        Dim loCadPar As String
 
         'Modulo Remisiones
         Dim lnNombre As String
@@ -256,7 +248,6 @@ Public Class Form3
         Dim lnNivServic As String
         Dim lnMarca As String
         Dim lnPlaca As String
-        Dim lnVIN As String
         Dim lnModelo As String
         Dim lnNumEco As String
         Dim lnSubmarca As String
@@ -264,7 +255,6 @@ Public Class Form3
         'Fin Autos Servicios
 
         Dim Lc As Long = -9
-        Dim LcSub As Long = -9
         'remisiones:
         Dim lnVendedor As String
         Dim lnComision As Double
@@ -274,22 +264,14 @@ Public Class Form3
         Dim lnAfectada As Integer
 
         Dim lnVence As String
-        Dim lnNota1 As String
-        Dim lnPed As String
         Dim lnTel As String
-        Dim lnFechaCancel As String
         Dim lnSerie As String
-        Dim lnMoneda2 As Integer
-        Dim LcCanProCancel As Double
         Dim lnSaldoaFavor As Double
 
         Dim ContaFilas As Integer 'variable para saber cuantos registros tiene la sentencia SQL
         Dim ContSub As Integer
         Dim ContFil3 As Integer
-        Dim CFec As DateTime
         Dim lnHora As String
-        Dim CFec2 As DateTime
-        Dim lnFechaVencimiento As String
         Dim lnCargo1Concepto As String = String.Empty
         Dim lnCargo1Cantidad As Double = 0
         Dim lnCargo2Concepto As String = String.Empty
@@ -297,7 +279,6 @@ Public Class Form3
         Dim lnCargo3Concepto As String = String.Empty
         Dim lnCargo3Cantidad As Double = 0
 
-        Dim lnVendedorD As String
         Dim lnMonedaD As Integer
 
         Dim lnPartidaPedido As Integer
@@ -849,7 +830,6 @@ Public Class Form3
 
     Private Sub BackgroundWorker2_DoWork(ByVal sender As System.Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles BackgroundWorker2.DoWork
         Dim CuatNavRev As Integer = 0 ' Cantidad de registros revisados
-        Dim lnMoneda As Integer
         ''***Remisiones Detalle
         '*********************Obtener la total de registros de la tabla
         Dim QryUltDet As New Odbc.OdbcDataAdapter("Select count(Id) as 'ID' from remisionesdetalle", BaseConnDatos)
@@ -860,10 +840,6 @@ Public Class Form3
         '************************************************
         '*************************leer registro por registro***************
         For i = 0 To CantidadReal - 1
-            Dim Lnnom2 As String
-            Dim Lncant2 As String
-            Dim Lnnomr2 As String
-            Dim Lncantr2 As Double
             Dim QryUltD As New Odbc.OdbcDataAdapter("Select count(Partida) as 'Partida' from remisionesdetalle Where ID=" & i & "", BaseConnDatos)
             Dim CantidarD As New DataSet
             Dim CantidadRealL As Integer
