@@ -14,7 +14,7 @@ Public Class Form3
     Dim Subiendo As String 'BACKGROUND1 Que esta subiendo
     Dim Ctot As Integer 'BACKGROUND1 Cantidad total que se va a subir
     Dim cance As Integer 'BACKGROUND1 cancelar proceso
-    Dim Rein As Integer 'BACKGROUND1 Reincorporar
+    Dim Rein As DialogResult 'BACKGROUND1 Reincorporar
     Dim BaseC As String 'Base seleccionada
     Dim Ni As Integer = 0 'BACKGROUND2 este es el valor del ID que se esta buscando para 
     Dim QPrecione As Short = 0 '0= Button1 Subir Informacion, 1 =  Button2 Buscar Registros
@@ -65,10 +65,10 @@ Public Class Form3
     Private Sub Form3_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         BaseConnWeb.Close()
     End Sub
-    Private Sub LeerConexion(ByVal blSELRIDOR As Boolean)
+    Private Sub LeerConexion(ByVal blPZP As Boolean)
         Dim stSeccion As String
 
-        If blSELRIDOR Then
+        If blPZP Then
             stSeccion                   = "Conexión a PZP"
 
             pbServidorPZP               = LeeEscribeInI(stSeccion, "Servidor", pbServidorPZP, True)
@@ -168,7 +168,7 @@ Public Class Form3
         Dim rob As New Odbc.OdbcDataAdapter("Select * from remisiones where Id=" & lnIdRemision, BaseConnDatos)
         Dim ROM As New DataSet
         Dim lnPlaca As String
-        Dim lnRENiv As String
+        Dim lnNumEco As String
 
         RemisionCorrecta = False
         rob.Fill(ROM, "remisiones")
@@ -181,8 +181,8 @@ Public Class Form3
                 rom2.SelectCommand.Parameters.AddWithValue("@Placas", lnPlaca.Trim)
                 rom2.Fill(ROM2Vie, "auto_servicio")
                 If ROM2Vie.Tables("auto_servicio").Rows.Count > 0 Then
-                    lnRENiv = ROM2Vie.Tables("auto_servicio").Rows(0)("Neconomico").ToString
-                    If Not lnRENiv = Space(0) Then
+                    lnNumEco = ROM2Vie.Tables("auto_servicio").Rows(0)("Neconomico").ToString
+                    If Not lnNumEco = Space(0) Then
                         RemisionCorrecta = True
                     End If
                 End If
@@ -747,13 +747,13 @@ Public Class Form3
             If cance = 1 Then 'Es un error
                 BackgroundWorker1.CancelAsync()
 
-                If Rein = 4 Then 'Reintentar
+                If Rein = DialogResult.Retry Then 'Reintentar
                     Button1.Enabled = True
                     Button2.Enabled = True
                     var = 0
                     Subiendo = ""
                     Label1.Text = "Subir informacion"
-                ElseIf Rein = 2 Then 'Cancelar
+                ElseIf Rein = DialogResult.Cancel Then 'Cancelar
                     End
                 End If
             End If
@@ -864,7 +864,7 @@ Public Class Form3
 
                         Qrys.Fill(Dats, "remisionesdetalle")
                         If Dats.Tables("remisionesdetalle").Rows.Count > 0 Then
-                            CuatNavRev = Val(CuatNavRev) + 1
+                            CuatNavRev += 1
                             Dim var_id As Object = Dats.Tables("remisionesdetalle").Rows(j)("Id").ToString
                             Dim var_partida As Object = Dats.Tables("remisionesdetalle").Rows(j)("Partida").ToString
                             Dim var_producto As String = Dats.Tables("remisionesdetalle").Rows(j)("Producto").ToString
@@ -907,7 +907,7 @@ Public Class Form3
 
                         Qrys.Fill(Dats, "remisionesdetalle")
                         If Dats.Tables("remisionesdetalle").Rows.Count > 0 Then
-                            CuatNavRev = Val(CuatNavRev) + 1
+                            CuatNavRev += 1
                             Dim var_id As Object = Dats.Tables("remisionesdetalle").Rows(j)("Id").ToString
                             Dim var_partida As Object = Dats.Tables("remisionesdetalle").Rows(j)("Partida").ToString
                             Dim var_producto As String = Dats.Tables("remisionesdetalle").Rows(j)("Producto").ToString
@@ -999,9 +999,9 @@ Public Class Form3
 
 
             Else
-                Dim Resz As String = MsgBox("¿Deseas crear un nuevo usuario?", MsgBoxStyle.Information + MsgBoxStyle.YesNo)
+                Dim Respuesta As MsgBoxResult = MsgBox("¿Deseas crear un nuevo usuario?", MsgBoxStyle.Information + MsgBoxStyle.YesNo)
 
-                If Resz = vbYes Then
+                If Respuesta = vbYes Then
                     TextBox2.Enabled = True
                     RadioButton1.Enabled = True
                     RadioButton2.Enabled = True
@@ -1041,10 +1041,10 @@ Public Class Form3
         End If
 
         If RadioButton1.Checked = True Then
-            ValorChek = "1"
+            ValorChek = 1
         End If
         If RadioButton2.Checked = True Then
-            ValorChek = "2"
+            ValorChek = 2
         End If
         Dim qry As String
         Dim Ctas As OdbcCommand
@@ -1080,8 +1080,8 @@ Public Class Form3
     End Sub
 
     Private Sub EliminarToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles EliminarToolStripMenuItem.Click
-        Dim Resps As String = MsgBox("¿Deseas eliminar este usuario?", MsgBoxStyle.Critical + MsgBoxStyle.YesNo + MsgBoxStyle.Question)
-        If Resps = vbYes Then
+        Dim Respuesta As MsgBoxResult = MsgBox("¿Deseas eliminar este usuario?", MsgBoxStyle.Critical + MsgBoxStyle.YesNo + MsgBoxStyle.Question)
+        If Respuesta = vbYes Then
             Dim qry As String = "Delete from Usuarios Where usuario=?"
             Dim Ctas As New OdbcCommand(qry, BaseConnWeb)
             Ctas.Parameters.AddWithValue("@Usuario", TextBox1.Text)
@@ -1117,8 +1117,8 @@ Public Class Form3
             TextBox1.Focus()
             Actu = 0
         Else
-            Dim Val As Short = MsgBox("¿Deseas salir?", MsgBoxStyle.Information + MsgBoxStyle.YesNo)
-            If Val = vbYes Then
+            Dim Respuesta As MsgBoxResult = MsgBox("¿Deseas salir?", MsgBoxStyle.Information + MsgBoxStyle.YesNo)
+            If Respuesta = vbYes Then
                 Me.Close()
             Else
                 Exit Sub
