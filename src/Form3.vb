@@ -15,7 +15,6 @@ Public Class Form3
     Dim Ctot As Integer 'BACKGROUND1 Cantidad total que se va a subir
     Dim cance As Integer 'BACKGROUND1 cancelar proceso
     Dim Rein As DialogResult 'BACKGROUND1 Reincorporar
-    Dim BaseC As String 'Base seleccionada
     Dim Ni As Integer = 0 'BACKGROUND2 este es el valor del ID que se esta buscando para 
     Dim QPrecione As Short = 0 '0= Button1 Subir Informacion, 1 =  Button2 Buscar Registros
     Dim ValorChek As Short 'valor del nivel de escancia

@@ -67,7 +67,7 @@ Module Modulo
         End If
         strCadena &= ";UID=" & strUsuario
         strCadena &= ";PWD=" & strPassw
-        strCadena &= ";OPTION=" & (18475).ToString
+        strCadena &= ";OPTION=18475"
 
         odbConn = New OdbcConnection
         odbConn.ConnectionString = strCadena
@@ -100,7 +100,7 @@ Module Modulo
         Dim Key As Short = Asc(Tecla.KeyChar)
 
         ' Enter is consumed and sent as Tab, moving focus to the next control.
-        If ((Key = 13)) Then
+        If Key = 13 Then
             Tecla.Handled = True
             SendKeys.Send("{TAB}")
         ElseIf Plantilla <> Space(0) Then
